@@ -1,4 +1,3 @@
-Imports VDM10Client.iDriver
 Imports System.ServiceModel
 Imports System.Runtime.InteropServices
 Imports System.Threading

@@ -173,13 +173,11 @@ Public Class HostDriver
     ' With no camera, each position reads the first character that its constraint allows.
     Public Sub ReadString(ByRef ResultString As String, ByRef score As Double) Implements iDriver.ReadString
         Log("ReadString")
-        Dim scores() As Double = Nothing
-        GetPerCharScore(scores)
         ResultString = ""
         For i As Short = 1 To stringSize
             ResultString &= If(constraints.ContainsKey(i) AndAlso constraints(i) <> "", constraints(i)(0), "?"c)
         Next
-        score = If(stringSize > 0, scores.Average(), 0)
+        score = If(stringSize > 0, CharScores().Average(), 0)
     End Sub
     Public Sub ReadStrings(ByRef ResultString As String, ByRef score As Double, ByRef NumOfStrings As String) Implements iDriver.ReadStrings
         Log("ReadStrings")
@@ -188,8 +186,12 @@ Public Class HostDriver
     End Sub
     Public Sub GetPerCharScore(ByRef ScoreAr() As Double) Implements iDriver.GetPerCharScore
         Log("GetPerCharScore")
-        ScoreAr = Enumerable.Range(1, stringSize).Select(Function(i) If(constraints.ContainsKey(CShort(i)), 1.0, 0.0)).ToArray()
+        ScoreAr = CharScores()
     End Sub
+    ' A position scores 1 where a constraint tells what it holds, else 0.
+    Private Function CharScores() As Double()
+        Return Enumerable.Range(1, stringSize).Select(Function(i) If(constraints.ContainsKey(CShort(i)), 1.0, 0.0)).ToArray()
+    End Function
     Public Function OCRFirstCharXPos() As Single Implements iDriver.OCRFirstCharXPos
         Log("OCRFirstCharXPos")
         Return region(0)
@@ -297,7 +299,7 @@ Public Class HostDriver
         Return CByte(vidchannum + 2)
     End Function
     Public Sub LEDNamesChanged(ByVal nm() As String) Implements iDriver.LEDNamesChanged
-        Log("LEDNamesChanged", nm)
+        Log("LEDNamesChanged", CObj(nm))
         ledNames = nm
     End Sub
     Public Sub LEDPowerChanged(ByVal pwr() As Single) Implements iDriver.LEDPowerChanged

@@ -173,6 +173,9 @@ Public Class HostDriver
     ' With no camera, each position reads the first character that its constraint allows.
     Public Sub ReadString(ByRef ResultString As String, ByRef score As Double) Implements iDriver.ReadString
         Log("ReadString")
+        ReadChars(ResultString, score)
+    End Sub
+    Private Sub ReadChars(ByRef ResultString As String, ByRef score As Double)
         ResultString = ""
         For i As Short = 1 To stringSize
             ResultString &= If(constraints.ContainsKey(i) AndAlso constraints(i) <> "", constraints(i)(0), "?"c)
@@ -181,7 +184,7 @@ Public Class HostDriver
     End Sub
     Public Sub ReadStrings(ByRef ResultString As String, ByRef score As Double, ByRef NumOfStrings As String) Implements iDriver.ReadStrings
         Log("ReadStrings")
-        ReadString(ResultString, score)
+        ReadChars(ResultString, score)
         NumOfStrings = "1"
     End Sub
     Public Sub GetPerCharScore(ByRef ScoreAr() As Double) Implements iDriver.GetPerCharScore
@@ -274,6 +277,9 @@ Public Class HostDriver
     ' The one blob is the target: found when it lies within MaxDistance of the given position.
     Public Function FindBlobs(ByVal MaxDistance As Double, ByRef xPos As Double, ByRef YPos As Double) As Boolean Implements iDriver.FindBlobs
         Log("FindBlobs", MaxDistance, xPos, YPos)
+        Return BlobWithin(MaxDistance, xPos, YPos)
+    End Function
+    Private Function BlobWithin(ByVal MaxDistance As Double, ByRef xPos As Double, ByRef YPos As Double) As Boolean
         Dim found As Boolean = Math.Sqrt((tx - xPos) ^ 2 + (ty - YPos) ^ 2) <= MaxDistance
         xPos = tx
         YPos = ty
@@ -281,7 +287,7 @@ Public Class HostDriver
     End Function
     Public Function FindBlobs2(ByRef method As Short, ByVal signedMaxOffset As Double, ByRef xPos As Double, ByRef YPos As Double) As Boolean Implements iDriver.FindBlobs2
         Log("FindBlobs2", method, signedMaxOffset, xPos, YPos)
-        Return FindBlobs(Math.Abs(signedMaxOffset), xPos, YPos)
+        Return BlobWithin(Math.Abs(signedMaxOffset), xPos, YPos)
     End Function
     ' The best focus lies in the middle of the swept amplitude.
     Public Function FindFocus(ByRef Amplitude As Short) As Integer Implements iDriver.FindFocus

@@ -295,7 +295,6 @@ Public Class clsHOption
             prox.Terminate()
 
         Catch ex As Exception
-            Dim scratch As Exception = ex
 
         End Try
         prox = Nothing
@@ -374,9 +373,8 @@ Public Class clsHOption
             ' EndpointNotFoundException from it means nothing is listening on the pipe.
             Try
                 prox = New clsProxy(New InstanceContext(cb), New NetNamedPipeBinding, New EndpointAddress("net.pipe://localhost/AlreLio/VDM10Host"))
-                Dim s As String = prox.ID
+                prox.ID()
             Catch ex As EndpointNotFoundException
-                Dim e As EndpointNotFoundException = ex
                 ' InstanceName must be something Process.Start can launch.
                 Process.Start(InstanceName)
                 sw.Reset()
@@ -386,9 +384,8 @@ Public Class clsHOption
                     Try
                         prox = New clsProxy(New InstanceContext(cb), New NetNamedPipeBinding, New EndpointAddress("net.pipe://localhost/AlreLio/VDM10Host"))
                         Thread.Sleep(500)
-                        Dim s2 As String = prox.ID
+                        prox.ID()
                     Catch ex2 As EndpointNotFoundException
-                        Dim ex2b As EndpointNotFoundException = ex2
                         ' Clearing prox is what keeps the loop going. If the stopwatch limit of
                         ' 10000 passes first, prox is still Nothing and SetCallback below throws
                         ' into the outer handler.

@@ -492,14 +492,14 @@ Public Class clsHOption
             If GetLicenses() And 4 Then ' VDM has OCR
                 Dim j As Short
                 Dim BoxR As Short
-                Dim mystr As String
-                Dim klm As Integer = MaxOCRStringSize()
-                For BoxR = 0 To klm - 1
-                    ' Positions are counted from the far end. With klm = 8, position 8 gives j = 0
+                Dim constraint As String
+                Dim maxSize As Integer = MaxOCRStringSize()
+                For BoxR = 0 To maxSize - 1
+                    ' Positions are counted from the far end. With maxSize = 8, position 8 gives j = 0
                     ' and SetConstraint(1), and position 1 gives j = 7 and SetConstraint(8).
-                    j = klm - CShort(ConMatrix(BoxR, 0))
-                    mystr = CStr(ConMatrix(BoxR, 1))
-                    SetConstraint(1 + j, mystr)
+                    j = maxSize - CShort(ConMatrix(BoxR, 0))
+                    constraint = CStr(ConMatrix(BoxR, 1))
+                    SetConstraint(1 + j, constraint)
                 Next BoxR            'Loop for each text character
             End If
         Catch ex As Exception

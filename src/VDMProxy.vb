@@ -84,7 +84,7 @@ Public Class clsHOption
     ''' </summary>
     Public Property Screen() As Boolean
         Get
-            ' LEXICON no real state recording here, just capture last control setting
+            ' No real state recording here, just capture last control setting
             ' as specified by user.
             Screen = mylocalScreen
         End Get
@@ -137,8 +137,8 @@ Public Class clsHOption
     ''' host writes back stays local. Only hornotVert, roi and score reach the caller.
     ''' </summary>
     Public Function EdgeDetect2(ByRef hornotVert As Boolean, ByRef roi() As Integer, Optional ByVal posScan As Boolean = True, Optional ByVal threshPercent As Single = 50, Optional ByRef score As Single = 0) As Integer
-        ' LEXICON - roi - rectangle corresponding to region to search
-        ' LEXICON - score - output value returned to client.
+        ' roi - rectangle corresponding to region to search
+        ' score - output value returned to client.
         EdgeDetect2 = prox.EdgeDetect2(hornotVert, roi, posScan, threshPercent, score)
     End Function 'EdgeDetect2
     Public Function GrabDirection(ByVal ch As Byte, ByVal YnotX As Boolean) As Byte
@@ -462,7 +462,7 @@ Public Class clsHOption
         GetNewProperties2 = Nothing
     End Function
     Public WriteOnly Property NetHostCallBack() As Object
-        'Notlmplemented
+        'NotImplemented
         Set(ByVal Value As Object)
 
         End Set

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The rules that the jobs rest on.
+''' The rules that those features rest on.
 ''' </summary>
 Public Class RuleTests
     Inherits HostTest

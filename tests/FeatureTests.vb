@@ -1,9 +1,9 @@
 Imports Xunit
 
 ''' <summary>
-''' One test a job, through clsHOption after Initialize3, against the stand-in host.
+''' One test for each feature of clsHOption, called after Initialize3, against the stand-in host.
 ''' </summary>
-Public Class JobTests
+Public Class FeatureTests
     Inherits HostTest
 
     <Fact>
